@@ -21,6 +21,42 @@ Public Class ForcesOnSlopes : Inherits BaseScreen
     Private VelocityBox As NumberBox
     Private TimeBox As NumberBox
 
+    Public Sub New()
+        Dim Blue As Color = Color.FromArgb(0, 90, 194)
+        Dim Line As Integer
+
+        Name = "ForcesOnSlopes"
+        MenuButton = New TextButton(New Point(720, 20), New Size(110, 50), "Menu", Main.Arial_15_Bold, New Point(29, 13), 3, Color.White, Blue, Blue, Blue, Color.White, Blue, Blue, Color.White, Color.Black)
+        SettingsButton = New TextButton(New Point(840, 20), New Size(110, 50), "Settings", Main.Arial_15_Bold, New Point(15, 13), 3, Color.White, Blue, Blue, Blue, Color.White, Blue, Blue, Color.White, Color.Black)
+        PlayButton = New PictureButton(New Point(480, 20), My.Resources.PlayDefault, My.Resources.PlayHover, My.Resources.PlayDown, -1, -1)
+        PauseButton = New PictureButton(New Point(540, 20), My.Resources.PauseDefault, My.Resources.PauseHover, My.Resources.PauseDown, -1, -1)
+        StopButton = New PictureButton(New Point(600, 20), My.Resources.StopDefault, My.Resources.StopHover, My.Resources.StopDown, -1, -1)
+
+        ' Each box stands beside its label, on the rows that Draw lays out.
+        Line = Main.AutoFitText(0, 103, 274, Main.Arial_15_Bold, "Block", False)
+        MassBox = New NumberBox(New Point(190, Line), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        Line = Main.AutoFitText(0, Line, 274, Main.Arial_15, "Mass:", False)
+        DistanceToWallBox = New NumberBox(New Point(190, Line), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        Line = Main.AutoFitText(0, Line, 274, Main.Arial_15, "Distance to Wall:", False)
+        FrictionBox = New NumberBox(New Point(190, Line), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        Line = Main.AutoFitText(0, Line, 274, Main.Arial_15, "Friction:", False)
+        AccelerationBox = New NumberBox(New Point(190, Line), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        Line = Main.AutoFitText(0, Line, 274, Main.Arial_15, "Acceleration:", False)
+        VelocityBox = New NumberBox(New Point(190, Line), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        Line = Main.AutoFitText(0, Line, 274, Main.Arial_15, "Velocity:", False)
+        Line = Main.AutoFitText(0, Line, 274, Main.Arial_15_Bold, "Slope", False)
+        SlopeAngleBox = New NumberBox(New Point(190, Line), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        Line = Main.AutoFitText(0, Line, 274, Main.Arial_15, "Angle:", False)
+        Line = Main.AutoFitText(0, Line, 274, Main.Arial_15_Bold, "System", False)
+        GravityBox = New NumberBox(New Point(190, Line), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        Line = Main.AutoFitText(0, Line, 274, Main.Arial_15, "Gravity:", False)
+        TimeBox = New NumberBox(New Point(190, Line), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        Line = Main.AutoFitText(0, Line, 274, Main.Arial_15, "Time:", False)
+
+        Simulation = New ForcesOnSlopesSimulation
+        GetValuesFromSim()
+    End Sub
+
     Public Overrides Sub HandleInput()
         ' Cleared only when no box reports Entered, so an accepted or a rejected entry both reset
         ' the run.

@@ -18,6 +18,21 @@ Public Class ForcesOnSlopesSimulation
     Public Mass, Acceleration, Velocity, SlopeAngle, Displacement, Friction As Single
     Public WallPosition, WallHeight As Single
     Public SlopeX, SlopeY, SlopeLength, SlopeDistance As Single
+
+    Public Sub New()
+        Location = New Point(274, 103)
+        Size = New Size(686, 617)
+        g = 9.8
+        ' Above this angle a slope 480 px wide would be taller than 614 px.
+        CritAngle = Main.Deg(Math.Atan(614 / 480))
+        Visible = True
+        WallHeight = 60
+        Mass = 2
+        SlopeDistance = 10
+        Friction = 3
+        SlopeAngle = 30
+        ResetVariables()
+    End Sub
     Public Sub ResetVariables()
         ' The slope fills 480 px of width, or 614 px of height above CritAngle. At 30 degrees the
         ' height is 277.1 and the length 554.3.
@@ -93,5 +108,40 @@ Public Class ForcesOnSlopesSimulation
 
             End If
         End If
+    End Sub
+
+    Public Overrides Sub Draw()
+        DrawScene(Main.GFX, Location, 1)
+    End Sub
+
+    ''' <summary>
+    ''' Draws a half-size copy of the scene into the image passed in.
+    ''' </summary>
+    Public Sub DrawToCustomImage(ByRef BMP As Image)
+        DrawScene(Graphics.FromImage(BMP), New Point(0, 0), 0.5)
+    End Sub
+
+    ''' <summary>
+    ''' The slope's foot is at the bottom right of the area, and the block and the wall are drawn
+    ''' along its surface. Along the slope from its top, the 40 px block starts a tenth of the way
+    ''' down and the 20 px wall stands Pixels(SlopeDistance) beyond the block's front, which the
+    ''' 60 px that ResetVariables takes off the Scale leaves room for.
+    ''' </summary>
+    Private Sub DrawScene(ByVal GFX As Graphics, ByVal Origin As Point, ByVal Zoom As Single)
+        Dim SlopeLeft As Single = (Size.Width - SlopeX) / 2
+        Dim BlockPosition As Single = 0.1 * SlopeLength + Pixels(Displacement)
+        WallPosition = 0.1 * SlopeLength + 40 + Pixels(SlopeDistance)
+
+        GFX.TranslateTransform(Origin.X, Origin.Y)
+        GFX.ScaleTransform(Zoom, Zoom)
+        GFX.FillRectangle(Brushes.LightSkyBlue, 0, 0, Size.Width, Size.Height)
+        GFX.FillPolygon(Brushes.ForestGreen, {New PointF(SlopeLeft, Size.Height - SlopeY), New PointF(SlopeLeft, Size.Height), New PointF(SlopeLeft + SlopeX, Size.Height)})
+
+        GFX.TranslateTransform(SlopeLeft, Size.Height - SlopeY)
+        GFX.RotateTransform(SlopeAngle)
+        GFX.FillRectangle(Brushes.Gray, WallPosition, -WallHeight, 20, WallHeight)
+        GFX.FillRectangle(Brushes.DimGray, BlockPosition, -40, 40, 40)
+        GFX.DrawString(Mass & "kg", Main.Arial_8, Brushes.White, BlockPosition + 2, -38)
+        GFX.ResetTransform()
     End Sub
 End Class

@@ -26,6 +26,39 @@ Inherits BaseScreen
     Dim Friction As Single
     Dim SlopeAngle As Single
 
+    Public Sub New()
+        Dim Red As Color = Color.FromArgb(199, 0, 0)
+        Dim currY As Integer
+
+        Name = "ForcesOnSlopesTest"
+        Simulation = New ForcesOnSlopesSimulation
+        Mass = Main.Rand.Next(1, 11)
+        DistanceToWall = Main.Rand.Next(2, 21)
+        SlopeAngle = Main.Rand.Next(10, 61)
+        ' Friction stays below the weight along the slope, so the block always reaches the wall.
+        Friction = Main.Rand.Next(0, CInt(Math.Floor(Mass * Simulation.g * Math.Sin(Main.Rad(SlopeAngle)))))
+        Simulation.SetTestVariables(Mass, DistanceToWall, Friction, SlopeAngle)
+        Simulation.Mode = SimulationMode.Test
+        Simulation.Visible = True
+        ' From rest, s = ½at², so t = √(2s/a).
+        CorrectTimeAnswer = Math.Round(CDec(Math.Sqrt(2 * DistanceToWall / Simulation.Acceleration)), 2)
+
+        MenuButton = New TextButton(New Point(720, 20), New Size(110, 50), "Menu", Main.Arial_15_Bold, New Point(29, 13), 3, Color.White, Red, Red, Red, Color.White, Red, Red, Color.White, Color.Black)
+        SettingsButton = New TextButton(New Point(840, 20), New Size(110, 50), "Settings", Main.Arial_15_Bold, New Point(15, 13), 3, Color.White, Red, Red, Red, Color.White, Red, Red, Color.White, Color.Black)
+        ' Each answer box stands beside its prompt, on the rows that Draw lays out.
+        currY = Main.AutoFitText(0, 103, 274, Main.Arial_15, "A block of mass " + Mass.ToString() + "kg is released from rest on a slope at an angle of " + SlopeAngle.ToString() + "° to the horizontal, with a constant friction of " + Friction.ToString() + "N. A wall perpendicular to the slope is " + DistanceToWall.ToString() + "m away from the block.", False)
+        currY = Main.AutoFitText(0, currY, 274, Main.Arial_15, "1) Calculate the normal reaction force on the block (N). [1]", False)
+        AnswerBox1 = New NumberBox(New Point(35, currY), New Size(150, 28), 2, 7, Main.Arial_15, Color.Black, Red)
+        currY = Main.AutoFitText(0, currY, 274, Main.Arial_15, "R:", False)
+        currY = Main.AutoFitText(0, currY, 274, Main.Arial_15, "2) Calculate the acceleration of the block (m/s²). [2]", False)
+        AnswerBox2 = New NumberBox(New Point(35, currY), New Size(150, 28), 2, 7, Main.Arial_15, Color.Black, Red)
+        currY = Main.AutoFitText(0, currY, 274, Main.Arial_15, "a:", False)
+        currY = Main.AutoFitText(0, currY, 274, Main.Arial_15, "3) Calculate the time taken for the mass to hit the wall (s). [2]", False)
+        AnswerBox3 = New NumberBox(New Point(35, currY), New Size(150, 28), 2, 7, Main.Arial_15, Color.Black, Red)
+        currY = Main.AutoFitText(0, currY, 274, Main.Arial_15, "t:", False)
+        MarkButton = New TextButton(New Point(35, currY), New Size(120, 40), "MARK", Main.Arial_15_Bold, New Point(30, 9), 3, Color.White, Red, Red, Red, Color.White, Red, Red, Color.White, Color.Black)
+    End Sub
+
     Public Overrides Sub HandleInput()
         If MenuButton.Clicked() = "Clicked" Then
             ScreenManager.UnloadScreen(Name)

@@ -270,4 +270,15 @@ Public Class Main
     Private Sub Form_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp
         DragFormPos = New Point
     End Sub
+    Private Sub Form_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        DragFormPos = New Point(MousePosition.X - Left, MousePosition.Y - Top)
+    End Sub
+
+    'Record presses and releases on the display for the screens to read during the next tick.
+    Private Sub Main_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        MouseButtonsDown.Add(New MouseButtonInfo With {.Button = e.Button, .Location = e.Location})
+    End Sub
+    Private Sub Main_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+        MouseButtonsUp.Add(New MouseButtonInfo With {.Button = e.Button, .Location = e.Location})
+    End Sub
 End Class

@@ -12,6 +12,14 @@ Public Class MyProgressButton
     Dim WellDoneAlpha As Integer
     Dim GoodJobAlpha As Integer
 
+    Public Sub New()
+        Name = "MyProgressButton"
+        Location = New Point(180, 520)
+        Size = New Point(600, 144)
+        GraphCoverX = 480
+        GraphCoverSrcRect = New Rectangle(0, 0, My.Resources.MyProgressButtonGraphCover.Width, My.Resources.MyProgressButtonGraphCover.Height)
+    End Sub
+
     ''' <summary>
     ''' At most one step per 25 ms, with AniCount kept between 0 and 100.
     ''' </summary>

@@ -23,6 +23,43 @@ Public Class ProjectileMotion : Inherits BaseScreen
     Private XDistanceBox As NumberBox
     Private TimeBox As NumberBox
 
+    Public Sub New()
+        Dim Blue As Color = Color.FromArgb(0, 90, 194)
+        Dim Line As Integer
+
+        Name = "ProjectileMotion"
+        MenuButton = New TextButton(New Point(720, 20), New Size(110, 50), "Menu", Main.Arial_15_Bold, New Point(29, 13), 3, Color.White, Blue, Blue, Blue, Color.White, Blue, Blue, Color.White, Color.Black)
+        SettingsButton = New TextButton(New Point(840, 20), New Size(110, 50), "Settings", Main.Arial_15_Bold, New Point(15, 13), 3, Color.White, Blue, Blue, Blue, Color.White, Blue, Blue, Color.White, Color.Black)
+        PlayButton = New PictureButton(New Point(480, 20), My.Resources.PlayDefault, My.Resources.PlayHover, My.Resources.PlayDown, -1, -1)
+        PauseButton = New PictureButton(New Point(540, 20), My.Resources.PauseDefault, My.Resources.PauseHover, My.Resources.PauseDown, -1, -1)
+        StopButton = New PictureButton(New Point(600, 20), My.Resources.StopDefault, My.Resources.StopHover, My.Resources.StopDown, -1, -1)
+
+        ' Each box stands beside its label, on the rows that Draw lays out; X and Y share a row.
+        Line = Main.AutoFitText(0, 103, 274, Main.Arial_15, "Ball Position", False)
+        PositionXBox = New NumberBox(New Point(25, Line), New Size(100, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        PositionYBox = New NumberBox(New Point(162, Line), New Size(100, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        Line += Main.GFX.MeasureString("Y:", Main.Arial_15).Height + 15
+        Line = Main.AutoFitText(0, Line, 274, Main.Arial_15, "Ball Velocity", False)
+        VelocityXBox = New NumberBox(New Point(25, Line), New Size(100, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        VelocityYBox = New NumberBox(New Point(162, Line), New Size(100, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        Line += Main.GFX.MeasureString("Y:", Main.Arial_15).Height + 15
+        BallSpeedBox = New NumberBox(New Point(190, Line), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        Line = Main.AutoFitText(0, Line, 274, Main.Arial_15, "Ball Speed:", False)
+        BallAngleBox = New NumberBox(New Point(190, Line), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        Line = Main.AutoFitText(0, Line, 274, Main.Arial_15, "Angle of Motion:", False)
+        WallHeightBox = New NumberBox(New Point(190, Line), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        Line = Main.AutoFitText(0, Line, 274, Main.Arial_15, "Wall Height:", False)
+        WallGapBox = New NumberBox(New Point(190, Line), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        Line = Main.AutoFitText(0, Line, 274, Main.Arial_15, "Wall Gap:", False)
+        XDistanceBox = New NumberBox(New Point(190, Line), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        Line = Main.AutoFitText(0, Line, 274, Main.Arial_15, "Horizontal Distance:", False)
+        TimeBox = New NumberBox(New Point(190, Line), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        Line = Main.AutoFitText(0, Line, 274, Main.Arial_15, "Time:", False)
+
+        Simulation = New ProjectileMotionSimulation
+        GetValuesFromSim()
+    End Sub
+
     Public Overrides Sub HandleInput()
         Dim ResetSim As Boolean = True
 

@@ -19,6 +19,52 @@ Public Class ProjectileMotionTest
     Dim WallHeight, WallGap As Integer
     Dim XDistance, Speed, Angle As Single
 
+    Public Sub New()
+        Dim Red As Color = Color.FromArgb(199, 0, 0)
+        Dim VertPosition As Integer
+        Dim TimeAtWall, HeightAtWall As Double
+
+        Name = "ProjectileMotionTest"
+        Simulation = New ProjectileMotionSimulation
+        Speed = Main.Rand.Next(10, 26)
+        Angle = Main.Rand.Next(20, 71)
+        XDistance = Main.Rand.Next(5, 26)
+        WallHeight = Main.Rand.Next(1, 6)
+        WallGap = Main.Rand.Next(1, 4)
+        Simulation.SetTestVariables(WallHeight, WallGap, Speed, Angle, XDistance)
+        Simulation.Mode = SimulationMode.Test
+        Simulation.Visible = True
+        ' The wall stands XDistance from the ball's start, so the ball reaches it when its range,
+        ' v²·sin 2θ / |g|, is at least that, and goes through when it is then between the gap's edges.
+        BallReachesWall = Speed ^ 2 * Math.Sin(2 * Main.Rad(Angle)) / Math.Abs(Simulation.g) >= XDistance
+        TimeAtWall = XDistance / Simulation.FiringV.X
+        HeightAtWall = Simulation.FiringV.Y * TimeAtWall + 0.5 * Simulation.g * TimeAtWall ^ 2
+        CorrectTimeAnswer = Math.Round(CDec(TimeAtWall), 2)
+        If BallReachesWall And HeightAtWall > WallHeight And HeightAtWall < WallHeight + WallGap Then
+            CorrectFinalAnswer = "Yes"
+        Else
+            CorrectFinalAnswer = "No"
+        End If
+
+        MenuButton = New TextButton(New Point(720, 20), New Size(110, 50), "Menu", Main.Arial_15_Bold, New Point(29, 13), 3, Color.White, Red, Red, Red, Color.White, Red, Red, Color.White, Color.Black)
+        SettingsButton = New TextButton(New Point(840, 20), New Size(110, 50), "Settings", Main.Arial_15_Bold, New Point(15, 13), 3, Color.White, Red, Red, Red, Color.White, Red, Red, Color.White, Color.Black)
+        ' Each answer box stands beside its prompt, on the rows that Draw lays out.
+        VertPosition = Main.AutoFitText(0, 103, 274, Arial_15, "A ball is fired from a cannon at " & Angle & "° to the horizontal at " & Speed & "m/s. A wall " & XDistance & "m away has a " & WallGap & "m gap " & WallHeight & "m above the ground.", False)
+        VertPosition = Main.AutoFitText(0, VertPosition, 274, Arial_15, "1) Calculate the X and Y components of the initial velocity (m/s). [2]", False)
+        AnswerBox1 = New NumberBox(New Point(35, VertPosition), New Size(150, 28), 2, 7, Main.Arial_15, Color.Black, Red)
+        VertPosition = VertPosition + (Main.GFX.MeasureString("X:", Arial_15).Height + 15)
+        AnswerBox2 = New NumberBox(New Point(35, VertPosition), New Size(150, 28), 2, 7, Main.Arial_15, Color.Black, Red)
+        If BallReachesWall = True Then
+            VertPosition = VertPosition + (Main.GFX.MeasureString("Y:", Arial_15).Height + 15)
+            VertPosition = Main.AutoFitText(0, VertPosition, 274, Arial_15, "2) Calculate the time at which the ball will reach the wall (s). [1]", False)
+        End If
+        AnswerBox3 = New NumberBox(New Point(35, VertPosition), New Size(150, 28), 2, 7, Main.Arial_15, Color.Black, Red)
+        VertPosition = VertPosition + (Main.GFX.MeasureString("t:", Arial_15).Height + 15)
+        VertPosition = Main.AutoFitText(0, VertPosition, 274, Arial_15, If(BallReachesWall, 3, 2) & ") Will the ball go through the gap? [3]", False)
+        AnswerButton1 = New TextButton(New Point(35, VertPosition), New Size(100, 40), "Yes", Main.Arial_15_Bold, New Point(32, 9), 3, Color.White, Red, Red, Red, Color.White, Red, Red, Color.White, Color.Black)
+        AnswerButton2 = New TextButton(New Point(155, VertPosition), New Size(100, 40), "No", Main.Arial_15_Bold, New Point(36, 9), 3, Color.White, Red, Red, Red, Color.White, Red, Red, Color.White, Color.Black)
+    End Sub
+
     Public Overrides Sub HandleInput()
         Dim ButtonOneClick, ButtonTwoClick As Boolean
         ButtonOneClick = False

@@ -16,6 +16,46 @@ Public Class ResolvingForces
 
     Private m1MassBox, m2MassBox, FrictionBox, AccelerationBox, GravityBox, XDistanceBox, YDistanceBox, TimeBox, VelocityBox, TensionBox As NumberBox
 
+    Public Sub New()
+        Dim Blue As Color = Color.FromArgb(0, 90, 194)
+        Dim y As Integer
+
+        Name = "ResolvingForces"
+        MenuButton = New TextButton(New Point(720, 20), New Size(110, 50), "Menu", Main.Arial_15_Bold, New Point(29, 13), 3, Color.White, Blue, Blue, Blue, Color.White, Blue, Blue, Color.White, Color.Black)
+        SettingsButton = New TextButton(New Point(840, 20), New Size(110, 50), "Settings", Main.Arial_15_Bold, New Point(15, 13), 3, Color.White, Blue, Blue, Blue, Color.White, Blue, Blue, Color.White, Color.Black)
+        PlayButton = New PictureButton(New Point(480, 20), My.Resources.PlayDefault, My.Resources.PlayHover, My.Resources.PlayDown, -1, -1)
+        PauseButton = New PictureButton(New Point(540, 20), My.Resources.PauseDefault, My.Resources.PauseHover, My.Resources.PauseDown, -1, -1)
+        StopButton = New PictureButton(New Point(600, 20), My.Resources.StopDefault, My.Resources.StopHover, My.Resources.StopDown, -1, -1)
+
+        ' Each box stands beside its label, on the rows that Draw lays out.
+        y = Main.AutoFitText(0, 103, 274, Main.Arial_15_Bold, "Mass 1 (m1)", False)
+        m1MassBox = New NumberBox(New Point(190, y), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        y = Main.AutoFitText(0, y, 274, Main.Arial_15, "Mass:", False)
+        XDistanceBox = New NumberBox(New Point(190, y), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        y = Main.AutoFitText(0, y, 274, Main.Arial_15, "Distance to Pulley:", False)
+        FrictionBox = New NumberBox(New Point(190, y), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        y = Main.AutoFitText(0, y, 274, Main.Arial_15, "Friction:", False)
+        y = Main.AutoFitText(0, y, 274, Main.Arial_15_Bold, "Mass 2 (m2)", False)
+        m2MassBox = New NumberBox(New Point(190, y), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        y = Main.AutoFitText(0, y, 274, Main.Arial_15, "Mass:", False)
+        YDistanceBox = New NumberBox(New Point(190, y), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        y = Main.AutoFitText(0, y, 274, Main.Arial_15, "Distance to Ground:", False)
+        y = Main.AutoFitText(0, y, 274, Main.Arial_15_Bold, "System", False)
+        VelocityBox = New NumberBox(New Point(190, y), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        y = Main.AutoFitText(0, y, 274, Main.Arial_15, "Velocity:", False)
+        AccelerationBox = New NumberBox(New Point(190, y), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        y = Main.AutoFitText(0, y, 274, Main.Arial_15, "Acceleration:", False)
+        GravityBox = New NumberBox(New Point(190, y), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        y = Main.AutoFitText(0, y, 274, Main.Arial_15, "Gravity:", False)
+        TimeBox = New NumberBox(New Point(190, y), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        y = Main.AutoFitText(0, y, 274, Main.Arial_15, "Time:", False)
+        TensionBox = New NumberBox(New Point(190, y), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
+        y = Main.AutoFitText(0, y, 274, Main.Arial_15, "Tension:", False)
+
+        Simulation = New ResolvingForcesSimulation
+        GetValuesFromSim()
+    End Sub
+
     Public Overrides Sub HandleInput()
         Dim DoUpdate As Boolean = True
         If MenuButton.Clicked = "Clicked" Then

@@ -34,6 +34,19 @@ Inherits BaseScreen
     Public xDist As Single
     Public yDist As Single
 
+    Public Sub New()
+        Location = New Point(274, 103)
+        Size = New Size(686, 617)
+        g = 9.8
+        Visible = True
+        m1Mass = 3
+        m2Mass = 2
+        Friction = 4
+        xDist = 5
+        yDist = CType(xDist * 0.8, Single)
+        ResetVariables()
+    End Sub
+
     Public Sub ResetVariables()
         ' Scale makes xDist span 250 px, so m1 starts 250 px right of its 630 px drawing offset.
         Scale = 250 / xDist

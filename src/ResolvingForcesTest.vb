@@ -16,6 +16,39 @@ Public Class ResolvingForcesTest
     Dim twoDPWarning As Boolean
     Dim m1Mass, m2Mass, Friction, xDist As Single
 
+    Public Sub New()
+        Dim Red As Color = Color.FromArgb(199, 0, 0)
+        Dim VertPosition As Integer
+
+        Name = "ResolvingForcesTest"
+        Simulation = New ResolvingForcesSimulation
+        m1Mass = Main.Rand.Next(1, 11)
+        m2Mass = Main.Rand.Next(1, 11)
+        xDist = Main.Rand.Next(2, 11)
+        ' Friction stays below m2's weight, so m2 always reaches the ground.
+        Friction = Main.Rand.Next(0, CInt(Math.Floor(m2Mass * Simulation.g)))
+        Simulation.SetTestVariables(m1Mass, m2Mass, Friction, xDist)
+        Simulation.Mode = SimulationMode.Test
+        Simulation.Visible = True
+        ' From rest, s = ½at², so t = √(2s/a).
+        CorrectTimeAnswer = Math.Round(CDec(Math.Sqrt(2 * Simulation.yDist / Simulation.Acceleration)), 2)
+
+        MenuButton = New TextButton(New Point(720, 20), New Size(110, 50), "Menu", Main.Arial_15_Bold, New Point(29, 13), 3, Color.White, Red, Red, Red, Color.White, Red, Red, Color.White, Color.Black)
+        SettingsButton = New TextButton(New Point(840, 20), New Size(110, 50), "Settings", Main.Arial_15_Bold, New Point(15, 13), 3, Color.White, Red, Red, Red, Color.White, Red, Red, Color.White, Color.Black)
+        ' Each answer box stands beside its prompt, on the rows that Draw lays out.
+        VertPosition = Main.AutoFitText(0, 103, 274, Arial_15, "Two masses are connected by a light, inextensible string over a smooth pulley. m1 has a mass of " & m1Mass & "kg and is on a horizontal surface with constant friction of " & Friction & "N. m2 has a mass of " & m2Mass & "kg and is " & xDist * 0.8 & "m above the ground. The system is released from rest.", False)
+        VertPosition = Main.AutoFitText(0, VertPosition, 274, Arial_15, "1) Calculate the tension in the string (N). [2]", False)
+        AnswerBox1 = New NumberBox(New Point(35, VertPosition), New Size(150, 28), 2, 7, Main.Arial_15, Color.Black, Red)
+        VertPosition = Main.AutoFitText(0, VertPosition, 274, Arial_15, "T:", False)
+        VertPosition = Main.AutoFitText(0, VertPosition, 274, Arial_15, "2) Calculate the acceleration of the system (m/s²). [2]", False)
+        AnswerBox2 = New NumberBox(New Point(35, VertPosition), New Size(150, 28), 2, 7, Main.Arial_15, Color.Black, Red)
+        VertPosition = Main.AutoFitText(0, VertPosition, 274, Arial_15, "a:", False)
+        VertPosition = Main.AutoFitText(0, VertPosition, 274, Arial_15, "3) Calculate the time taken for m2 to reach the ground (s). [2]", False)
+        AnswerBox3 = New NumberBox(New Point(35, VertPosition), New Size(150, 28), 2, 7, Main.Arial_15, Color.Black, Red)
+        VertPosition = Main.AutoFitText(0, VertPosition, 274, Arial_15, "t:", False)
+        MarkButton = New TextButton(New Point(35, VertPosition), New Size(120, 40), "MARK", Main.Arial_15_Bold, New Point(30, 9), 3, Color.White, Red, Red, Red, Color.White, Red, Red, Color.White, Color.Black)
+    End Sub
+
     Public Overrides Sub HandleInput()
         If MenuButton.Clicked = "Clicked" Then
             ScreenManager.UnloadScreen(Name)

@@ -8,6 +8,19 @@ Public Class Settings : Inherits BaseScreen
     Dim BorderColourSelector As TextButton
     Dim EnableDebugToggling As TextButton
 
+    Public Sub New(ByVal ParamArray InputPreviousScreens() As BaseScreen)
+        Dim Purple As Color = Color.FromArgb(166, 0, 232)
+        ' Each option's button stands to the right of the longer label, on its label's row as Draw places it.
+        Dim OptionX As Integer = 30 + CInt(Main.GFX.MeasureString("Enable Debug Toggling: ", Main.Arial_20).Width)
+        Dim RowHeight As Integer = CInt(Main.GFX.MeasureString("Program Border Colour: ", Main.Arial_20).Height + 10)
+
+        Name = "Settings"
+        PreviousScreens = New List(Of BaseScreen)(InputPreviousScreens)
+        BackButton = New TextButton(New Point(20, 640), New Size(150, 50), "Back", Main.Arial_20_Bold, New Point(38, 8), 3, Color.White, Purple, Purple, Purple, Color.White, Purple, Purple, Color.White, Color.Black)
+        BorderColourSelector = New TextButton(New Point(OptionX, 150), New Size(100, 35), "", Main.Arial_15, New Point(0, 0), 3, Main.BackColor, Color.Black, Color.Black, Main.BackColor, Color.Black, Main.BackColor, Main.BackColor, Color.Black, Main.BackColor)
+        EnableDebugToggling = New TextButton(New Point(OptionX, 150 + RowHeight), New Size(100, 35), If(Main.DebugToggling, "ON", "OFF"), Main.Arial_15, New Point(10, 6), 3, Color.White, Purple, Purple, Purple, Color.White, Purple, Purple, Color.White, Color.Black)
+    End Sub
+
     Public Overrides Sub HandleInput()
         If BackButton.Clicked = "Clicked" Then 'if back button has been clicked
             ScreenManager.UnloadScreen(Name) 'shutdown self

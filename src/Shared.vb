@@ -38,6 +38,17 @@ Public Class NumberBox
     Private FocusedBorderColour As Color
     Private twoDPWarning As Boolean
 
+    Sub New(ByVal InputLocation As Point, ByVal InputSize As Size, ByVal InputBorderThickness As Integer, ByVal InputMaxChars As Integer, ByVal InputFont As Font, ByVal InputDefaultBorderColour As Color, ByVal InputFocusedBorderColour As Color)
+        Text = ""
+        Location = InputLocation
+        Size = InputSize
+        BorderThickness = InputBorderThickness
+        MaxChars = InputMaxChars
+        Font = InputFont
+        DefaultBorderColour = InputDefaultBorderColour
+        FocusedBorderColour = InputFocusedBorderColour
+    End Sub
+
     'Handles the input to this
     Public Function HandleInput()
         If Focused = True Then
@@ -171,6 +182,17 @@ Public Class WritingBox
     Public ReachedMaxChars As Boolean
     Private DefaultBorderColour As Color
     Private FocusedBorderColour As Color
+
+    Sub New(ByVal InputLocation As Point, ByVal InputSize As Size, ByVal InputBorderThickness As Integer, ByVal InputMaxChars As Integer, ByVal InputFont As Font, ByVal InputDefaultBorderColour As Color, ByVal InputFocusedBorderColour As Color)
+        Text = ""
+        Location = InputLocation
+        Size = InputSize
+        BorderThickness = InputBorderThickness
+        MaxChars = InputMaxChars
+        Font = InputFont
+        DefaultBorderColour = InputDefaultBorderColour
+        FocusedBorderColour = InputFocusedBorderColour
+    End Sub
 
     Public Function HandleInput()
         If Focused = True Then

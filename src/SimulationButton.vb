@@ -13,6 +13,18 @@ Public Class SimulationButton
     Dim MassRect As Rectangle
     Dim ProjectileRect As Rectangle
 
+    ' The shapes start where Update puts them at AniCount 0.
+    Public Sub New()
+        Name = "SimulationButton"
+        Location = New Point(180, 180)
+        Size = New Point(600, 144)
+        LPoints = {New Point(560, 205), New Point(574, 205), New Point(574, 277), New Point(600, 277), New Point(600, 291), New Point(560, 291)}
+        LTriangle = {New Point(610, 291), New Point(680, 291), New Point(680, 268)}
+        IRect = New Rectangle(740, 245, 14, 46)
+        MassRect = New Rectangle(699, 245, 20, 20)
+        ProjectileRect = New Rectangle(254, 231, 20, 20)
+    End Sub
+
     ''' <summary>
     ''' At most one animation step per 25 ms, whatever the frame rate, so a full 50-step sweep takes
     ''' over 1.25 s.

@@ -31,6 +31,35 @@ Public Class SimulationMenu
     Dim PMSimulation As ProjectileMotionSimulation
     Dim VisibleSimulation As String
 
+    Public Sub New()
+        Dim Blue As Color = Color.FromArgb(0, 90, 194)
+        Name = "SimulationMenu"
+
+        ReDim Simulations(2)
+        Simulations(0).Title = "Projectile Motion"
+        Simulations(0).Description = "A ball is fired from the ground at a chosen speed and angle towards a wall with a gap in it. Follow its position, velocity and time as it flies, passes through the gap or hits the wall, and lands."
+        Simulations(1).Title = "Forces On Slopes"
+        Simulations(1).Description = "A block slides from rest down a slope towards a wall. Change its mass, the friction, the angle of the slope and gravity, and follow its acceleration, velocity and time until it reaches the wall."
+        Simulations(2).Title = "Resolving Forces"
+        Simulations(2).Description = "A mass on a table is pulled towards a pulley by a second mass hanging over it. Change the masses, the friction and the distances, and follow the acceleration, velocity, tension and time until the hanging mass reaches the ground."
+        ' Each launch button is centred in its third of the left half, between the dividers.
+        For x As Integer = 0 To 2
+            Dim TextSize As SizeF = Main.GFX.MeasureString(Simulations(x).Title, Main.Arial_20_Bold)
+            Simulations(x).Location = New Point(0, CInt(SimulationInfoHeight * (x + 0.5)))
+            Simulations(x).LaunchButton = New TextButton(New Point(40, Simulations(x).Location.Y + 63), New Size(400, 80), Simulations(x).Title, Main.Arial_20_Bold, New Point(CInt(400 - TextSize.Width) \ 2, CInt(80 - TextSize.Height) \ 2), 3, Color.White, Blue, Blue, Blue, Color.White, Blue, Blue, Color.White, Color.Black)
+            Simulations(x).Enabled = True
+        Next
+
+        MainMenuButton = New TextButton(New Point(640, 25), New Size(150, 50), "Main Menu", Main.Arial_15_Bold, New Point(22, 13), 3, Color.White, Blue, Blue, Blue, Color.White, Blue, Blue, Color.White, Color.Black)
+        SettingsButton = New TextButton(New Point(800, 25), New Size(150, 50), "Settings", Main.Arial_15_Bold, New Point(35, 13), 3, Color.White, Blue, Blue, Blue, Color.White, Blue, Blue, Color.White, Color.Black)
+
+        ' The previews share the simulation area's size and draw at half of it.
+        BMP = New Bitmap(686 \ 2, 617 \ 2)
+        FOSSimulation = New ForcesOnSlopesSimulation With {.Enabled = True}
+        RFSimulation = New ResolvingForcesSimulation With {.Enabled = True}
+        PMSimulation = New ProjectileMotionSimulation With {.Enabled = True}
+    End Sub
+
     Public Overrides Sub Update()
 
 

@@ -16,6 +16,15 @@ Public Class TestButton
     Dim Tick2Alpha As Integer
     Dim Cross1Alpha As Integer
 
+    Public Sub New()
+        Name = "TestButton"
+        Location = New Point(180, 350)
+        Size = New Point(600, 144)
+        Tick1Points = {New Point(560, 415), New Point(575, 432), New Point(600, 395)}
+        Tick2Points = {New Point(620, 415), New Point(635, 432), New Point(660, 395)}
+        Cross1Points = {New Point(690, 397), New Point(725, 432), New Point(725, 397), New Point(690, 432)}
+    End Sub
+
     ''' <summary>
     ''' At most one step every 25 ms; AniCount moves by 2 and is clamped to 0..100 after an
     ''' overshoot.

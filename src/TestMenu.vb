@@ -21,6 +21,35 @@ Public Class TestMenu
     ''' </summary>
     Const TestInfoHeight As Single = 102.85714285714
 
+    Public Sub New()
+        Dim Red As Color = Color.FromArgb(199, 0, 0)
+        Dim Results As List(Of MyProgressReport.TestReportInfo) = TestReport.ReadTestReports()
+
+        Name = "TestMenu"
+        MainMenuButton = New TextButton(New Point(640, 25), New Size(150, 50), "Main Menu", Arial_15_Bold, New Point(22, 13), 3, Color.White, Red, Red, Red, Color.White, Red, Red, Color.White, Color.Black)
+        SettingsButton = New TextButton(New Point(800, 25), New Size(150, 50), "Settings", Arial_15_Bold, New Point(35, 13), 3, Color.White, Red, Red, Red, Color.White, Red, Red, Color.White, Color.Black)
+        RandomTestButton = New TextButton(New Point(660, 127), New Size(130, 55), "START", Arial_15_Bold, New Point(34, 15), 3, Color.White, Red, Red, Red, Color.White, Red, Red, Color.White, Color.Black)
+
+        ' The three tests fill the rows under RANDOM; the last two rows are kept empty.
+        NumOfTests = 3
+        ReDim Tests(4)
+        Tests(0).Title = "Projectile Motion"
+        Tests(1).Title = "Forces On Slopes"
+        Tests(2).Title = "Resolving Forces"
+        For Count As Integer = 0 To 4
+            Dim Title As String = Tests(Count).Title
+            Dim Scores As List(Of Integer) = Results.Where(Function(Result) Result.Category = Title).Select(Function(Result) Result.Score).ToList()
+            Tests(Count).Location = New Point(0, CInt(TestInfoHeight * (Count + 2)))
+            Tests(Count).TestButton = New TextButton(New Point(790, Tests(Count).Location.Y + 25), New Size(130, 55), "START", Arial_15_Bold, New Point(34, 15), 3, Color.White, Red, Red, Red, Color.White, Red, Red, Color.White, Color.Black)
+            Tests(Count).Enabled = Count < NumOfTests
+            If Scores.Count = 0 Then
+                Tests(Count).AvgScore = -1
+            Else
+                Tests(Count).AvgScore = CInt(Math.Round(Scores.Average()))
+            End If
+        Next
+    End Sub
+
     Public Overrides Sub HandleInput()
         ' Empty means nothing was chosen this frame.
         Dim TestSelected As String = ""
@@ -73,7 +102,7 @@ Public Class TestMenu
         RandomTestButton.Draw()
         For Count As Integer = 0 To 4
             If Tests(Count).Enabled = True Then
-                Main.GFX.DrawLine(New Pen(New SolidBrush(Color.FromArgb(199, 0, 0)), 5), 205.7142857143, Tests(Count).Location.Y, 754.2857142857, Tests(Count).Location.Y)
+                Main.GFX.DrawLine(New Pen(New SolidBrush(Color.FromArgb(199, 0, 0)), 5), 205.7142857143F, Tests(Count).Location.Y, 754.2857142857F, Tests(Count).Location.Y)
                 ' Centred on x = 480, halfway across the 960 px width that the divider spans.
                 Main.GFX.DrawString(Tests(Count).Title, Arial_30_Bold, New SolidBrush(Color.FromArgb(199, 0, 0)), New Point(480 - Main.GFX.MeasureString(Tests(Count).Title, Arial_30_Bold).Width \ 2, Tests(Count).Location.Y + 10))
                 If Tests(Count).AvgScore = -1 Then

@@ -11,6 +11,47 @@ Public Class TestReport
     Dim TotalAchieved As Integer
     Dim TotalOutOf As Integer
 
+    ''' <summary>
+    ''' Marks the test and adds its result to the current user's save file.
+    ''' </summary>
+    Public Sub New(ByVal Title As String, ByVal InputParts As List(Of TestQuestionPart))
+        Dim Red As Color = Color.FromArgb(199, 0, 0)
+        Dim SavedText As String = ReadSaveFile()
+
+        Name = Title
+        Location = New Point(274, 103)
+        Size = New Size(686, 617)
+        CompletionDate = Now
+        Parts = InputParts
+        For Each Part As TestQuestionPart In Parts
+            TotalAchieved += Part.ScoreAchieved
+            TotalOutOf += Part.ScoreOutOf
+        Next
+        AnotherTestButton = New TextButton(New Point(Location.X + Size.Width \ 2 - 90, 650), New Size(180, 50), "Another Test", Main.Arial_15_Bold, New Point(32, 13), 3, Color.White, Red, Red, Red, Color.White, Red, Red, Color.White, Color.Black)
+
+        If SavedText <> "" Then SavedText &= vbLf
+        SavedText &= Name & "," & CInt(Math.Round(TotalAchieved / TotalOutOf * 100)) & "," & CompletionDate.ToString("o")
+        IO.File.WriteAllText(Main.CurrentUser & ".sv", Main.EncryptString(SavedText))
+    End Sub
+
+    ''' <summary>
+    ''' The current user's save file, decrypted: one line a result, with its category, score in %
+    ''' and completion date.
+    ''' </summary>
+    Private Shared Function ReadSaveFile() As String
+        If Not IO.File.Exists(Main.CurrentUser & ".sv") Then Return ""
+        Return Main.DecryptString(IO.File.ReadAllText(Main.CurrentUser & ".sv"))
+    End Function
+
+    Public Shared Function ReadTestReports() As List(Of MyProgressReport.TestReportInfo)
+        Dim Reports As New List(Of MyProgressReport.TestReportInfo)
+        For Each Line As String In ReadSaveFile().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+            Dim Fields() As String = Line.Split(","c)
+            Reports.Add(New MyProgressReport.TestReportInfo With {.Category = Fields(0), .Score = CInt(Fields(1)), .CompletionDate = Date.Parse(Fields(2), Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.RoundtripKind)})
+        Next
+        Return Reports
+    End Function
+
     Public Overrides Sub Update()
         ' Name selects the test to restart: that test screen is unloaded by name before a fresh
         ' one is added. Other names do nothing.

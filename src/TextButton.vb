@@ -16,6 +16,24 @@ Public Class TextButton
     Private Margin As Point
     Private BorderThickness As Integer
 
+    Sub New(ByVal InputLocation As Point, ByVal InputSize As Size, ByVal InputText As String, ByVal InputTextFont As Font, ByVal InputMargin As Point, ByVal InputBorderThickness As Integer, ByVal InputDefaultBackColour As Color, ByVal InputDefaultTextColour As Color, ByVal InputDefaultBorderColour As Color, ByVal InputHoverBackColour As Color, ByVal InputHoverTextColour As Color, ByVal InputHoverBorderColour As Color, ByVal InputMouseDownBackColour As Color, ByVal InputMouseDownTextColour As Color, ByVal InputMouseDownBorderColour As Color)
+        Location = InputLocation
+        Size = InputSize
+        Text = InputText
+        TextFont = InputTextFont
+        Margin = InputMargin
+        BorderThickness = InputBorderThickness
+        DefaultBackColour = InputDefaultBackColour
+        DefaultTextColour = InputDefaultTextColour
+        DefaultBorderColour = InputDefaultBorderColour
+        HoverBackColour = InputHoverBackColour
+        HoverTextColour = InputHoverTextColour
+        HoverBorderColour = InputHoverBorderColour
+        MouseDownBackColour = InputMouseDownBackColour
+        MouseDownTextColour = InputMouseDownTextColour
+        MouseDownBorderColour = InputMouseDownBorderColour
+    End Sub
+
     ''' <summary>
     ''' Each state fills the full rectangle, then strokes the border, then writes the text at
     ''' Location plus Margin, so the text lies on top.

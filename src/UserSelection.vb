@@ -9,6 +9,15 @@ Public Class UserSelection
     Protected UserAlreadyExistsError As DateTime
     Protected SectionColour As Color
 
+    Protected Sub New(ByVal InputName As String, ByVal InputSectionColour As Color)
+        Name = InputName
+        SectionColour = InputSectionColour
+        MenuButton = New TextButton(New Point(20, 640), New Size(150, 50), "Main Menu", Main.Arial_15_Bold, New Point(22, 13), 3, Color.White, SectionColour, SectionColour, SectionColour, Color.White, SectionColour, SectionColour, Color.White, Color.Black)
+        NewUserBox = New WritingBox(New Point(505, 125), New Size(250, 35), 2, 10, Main.Arial_15, Color.Black, SectionColour)
+        CreateUserButton = New TextButton(New Point(770, 122), New Size(120, 40), "Create", Main.Arial_15_Bold, New Point(28, 9), 3, Color.White, SectionColour, SectionColour, SectionColour, Color.White, SectionColour, SectionColour, Color.White, Color.Black)
+        RefreshExistingUserLists()
+    End Sub
+
     ''' <summary>
     ''' Rebuilds the name list and the menus from the .sv files in the working directory. Both lists
     ''' are cleared first so repeated calls do not duplicate entries.
@@ -25,7 +34,7 @@ Public Class UserSelection
             Else
                 ' Strips the folder and the last three characters, so "C:\Sim\Sam.sv" becomes
                 ' "Sam".
-                FilePath = FilePath.Replace(Environment.CurrentDirectory + "\", "")
+                FilePath = FilePath.Replace(Environment.CurrentDirectory + IO.Path.DirectorySeparatorChar, "")
                 FilePath = FilePath.Substring(0, FilePath.Length - 3)
                 Users.Add(FilePath)
             End If
