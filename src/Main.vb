@@ -221,7 +221,7 @@ Public Class Main
 
     'Adds key to keys down list when key is down.
     Private Sub Main_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
-        KeysDown.Add(e.KeyValue)
+        KeysDown.Add(e.KeyCode) 'KeyCode, as Mono adds the modifier keys to KeyValue.
     End Sub
 
     'Adds key to keys up list when key is released.
