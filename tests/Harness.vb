@@ -109,22 +109,24 @@ Public Module Harness
     End Sub
 
     ''' <summary>
-    ''' Clicks into Box and enters Text there.
+    ''' Clicks into Box, rubs out what it shows and enters Text there.
     ''' </summary>
     Public Sub Enter(ByVal Box As NumberBox, ByVal Text As String)
         ClickOn(Box)
+        App.KeysDown.AddRange(Enumerable.Repeat(CInt(Keys.Back), Box.Text.Length))
         TypeKeys(Text & vbLf)
     End Sub
 
     ''' <summary>
     ''' Frames with the simulation's tick timer wound back, so that each frame moves it on by
-    ''' its 0.01 s step, until Done or a limit of frames.
+    ''' its 0.01 s step, until Done or a limit of frames. A simulation that no screen holds is
+    ''' updated Alone.
     ''' </summary>
-    Public Sub RunFrames(ByVal Simulation As BaseScreen, ByVal Done As Func(Of Boolean))
+    Public Sub RunFrames(ByVal Simulation As BaseScreen, ByVal Done As Func(Of Boolean), Optional ByVal Alone As Boolean = False)
         For Count As Integer = 1 To 3000
             If Done() Then Exit Sub
             Simulation.GetType().GetField("TTimer").SetValue(Simulation, Date.MinValue)
-            Frame()
+            If Alone Then Simulation.Update() Else Frame()
         Next
         Assert.True(Done(), "The run did not end.")
     End Sub
