@@ -30,7 +30,10 @@ Public Module Harness
         ScreenList().RemoveAll(Function(Screen) TypeOf Screen IsNot Debug)
         Shared_("NewScreens").Clear()
         GetType(Main).GetMethod("Main_Load", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(App, {App, EventArgs.Empty})
-        Environment.CurrentDirectory = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())).FullName
+        ' A new folder, named with a backslash as Main_Load names its own.
+        Dim Folder As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
+        IO.Directory.CreateDirectory(Folder & "/Users")
+        Environment.CurrentDirectory = Folder & "\Users"
         App.CurrentUser = ""
         App.DebugToggling = False
         Frame()

@@ -40,7 +40,7 @@ Public Class TestSectionTests
     <Fact>
     Public Sub CreatingAndChoosingAUserOpensTheTestMenu()
         ChooseNewUser("ann1")
-        Assert.True(IO.File.Exists("ann1.sv"))
+        Assert.Equal("", IO.File.ReadAllText("ann1.sv"))
         Assert.Equal("ann1", App.CurrentUser)
         Assert.Equal({"TestMenu"}, ActiveNames())
     End Sub
