@@ -54,7 +54,6 @@ Public Class ProjectileMotion : Inherits BaseScreen
         XDistanceBox = New NumberBox(New Point(190, Line), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
         Line = Main.AutoFitText(0, Line, 274, Main.Arial_15, "Horizontal Distance:", False)
         TimeBox = New NumberBox(New Point(190, Line), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
-        Line = Main.AutoFitText(0, Line, 274, Main.Arial_15, "Time:", False)
 
         Simulation = New ProjectileMotionSimulation
         GetValuesFromSim()

@@ -50,7 +50,6 @@ Public Class ResolvingForces
         TimeBox = New NumberBox(New Point(190, y), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
         y = Main.AutoFitText(0, y, 274, Main.Arial_15, "Time:", False)
         TensionBox = New NumberBox(New Point(190, y), New Size(80, 28), 2, 7, Main.Arial_15, Color.Black, Blue)
-        y = Main.AutoFitText(0, y, 274, Main.Arial_15, "Tension:", False)
 
         Simulation = New ResolvingForcesSimulation
         GetValuesFromSim()
