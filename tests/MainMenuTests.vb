@@ -38,6 +38,19 @@ Public Class MainMenuTests
     End Sub
 
     <Fact>
+    Public Sub TheColourChosenInTheDialogBecomesTheBorder()
+        StartAtMainMenu()
+        Click(30, 20)
+        Dim Selector As TextButton = Field(Of TextButton)(Screen(Of Settings)(), "BorderColourSelector")
+        Assert.Equal(Color.Black, Selector.DefaultBackColour)
+        App.ColourSelect.Color = Color.Teal
+        Assert.Equal(1, DialogsDuring(Sub() ClickOn(Selector)))
+        Assert.Equal(Color.Teal, App.BackColor)
+        Assert.Equal(Color.Teal, Selector.DefaultBackColour)
+        App.BackColor = Color.Black
+    End Sub
+
+    <Fact>
     Public Sub DraggingTheBorderMovesTheWindow()
         StartAtMainMenu()
         Dim Start As Point = App.Location
