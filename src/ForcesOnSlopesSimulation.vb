@@ -118,7 +118,9 @@ Public Class ForcesOnSlopesSimulation
     ''' Draws a half-size copy of the scene into the image passed in.
     ''' </summary>
     Public Sub DrawToCustomImage(ByRef BMP As Image)
-        DrawScene(Graphics.FromImage(BMP), New Point(0, 0), 0.5)
+        Dim G As Graphics = Graphics.FromImage(BMP)
+        DrawScene(G, New Point(0, 0), 0.5)
+        G.Dispose()
     End Sub
 
     ''' <summary>

@@ -43,8 +43,9 @@ Public Class Main
     'Calls the color select dialogue and sets colour.
     Public Sub SelectColour(ByRef Button As TextButton)
         ProgramPause = True 'Pause main program so that color window doesn't flicker.
-        ColourSelect.ShowDialog()
+        Dim Result As DialogResult = ColourSelect.ShowDialog()
         ProgramPause = False
+        If Result <> DialogResult.OK Then Exit Sub 'Cancel keeps the colours as they were.
         Button.DefaultBackColour = ColourSelect.Color
         Button.HoverBackColour = ColourSelect.Color
         Button.MouseDownBackColour = ColourSelect.Color

@@ -164,9 +164,9 @@ Public Class ProjectileMotion : Inherits BaseScreen
         VelocityYBox.Text = Math.Round(Simulation.BallV.Y, 2)
 
         BallSpeedBox.Text = Math.Round(Math.Sqrt((Simulation.BallV.X ^ 2) + (Simulation.BallV.Y ^ 2)), 2)
-        ' Atan of the ratio only spans −90 to 90 degrees, so this angle does not tell motion to
-        ' the left from motion to the right. For example, (3, 3) gives 45.
-        BallAngleBox.Text = Math.Round(Main.Deg(Math.Atan(Simulation.BallV.Y / Simulation.BallV.X)), 2)
+        ' Atan2 takes the signs of both parts, so motion to the left reads past 90 degrees. For
+        ' example, (3, 3) gives 45 and (-3, 3) gives 135.
+        BallAngleBox.Text = Math.Round(Main.Deg(Math.Atan2(Simulation.BallV.Y, Simulation.BallV.X)), 2)
 
         WallHeightBox.Text = Math.Round(Simulation.Metres(500 - Simulation.WallY2), 2)
         ' Depends on WallHeightBox having been set just above; the gap is the top edge in metres

@@ -153,15 +153,17 @@ Inherits BaseScreen
     ''' on-screen 2·BallRadius.
     ''' </summary>
     Public Sub DrawToCustomImage(ByRef BMP As Image)
+        Dim G As Graphics = Graphics.FromImage(BMP)
         ' Draw Ground
-        Graphics.FromImage(BMP).FillRectangle(Brushes.LightSkyBlue, 0, 0, Size.Width \ 2, GroundY \ 2)
-        Graphics.FromImage(BMP).FillRectangle(Brushes.ForestGreen, 0, GroundY \ 2, Size.Width \ 2, (Size.Height - GroundY) \ 2)
+        G.FillRectangle(Brushes.LightSkyBlue, 0, 0, Size.Width \ 2, GroundY \ 2)
+        G.FillRectangle(Brushes.ForestGreen, 0, GroundY \ 2, Size.Width \ 2, (Size.Height - GroundY) \ 2)
 
         ' Draw Wall
-        Graphics.FromImage(BMP).FillRectangle(Brushes.Gray, (WallX + BallRadius) \ 2, 0, WallWidth \ 2, (CType(WallY1, Int32) - BallRadius) \ 2)
-        Graphics.FromImage(BMP).FillRectangle(Brushes.Gray, (WallX + BallRadius) \ 2, (CType(WallY2, Int32) + BallRadius) \ 2, WallWidth \ 2, (GroundY - CType(WallY2, Int32) - BallRadius) \ 2)
+        G.FillRectangle(Brushes.Gray, (WallX + BallRadius) \ 2, 0, WallWidth \ 2, (CType(WallY1, Int32) - BallRadius) \ 2)
+        G.FillRectangle(Brushes.Gray, (WallX + BallRadius) \ 2, (CType(WallY2, Int32) + BallRadius) \ 2, WallWidth \ 2, (GroundY - CType(WallY2, Int32) - BallRadius) \ 2)
 
         ' Draw Ball
-        Graphics.FromImage(BMP).FillEllipse(Brushes.Black, CType((BallS.X - BallRadius) \ 2, Int64), CType((GroundY - BallS.Y - 2 * BallRadius) \ 2, Int64), BallRadius, BallRadius)
+        G.FillEllipse(Brushes.Black, CType((BallS.X - BallRadius) \ 2, Int64), CType((GroundY - BallS.Y - 2 * BallRadius) \ 2, Int64), BallRadius, BallRadius)
+        G.Dispose()
     End Sub
 End Class

@@ -132,6 +132,13 @@ Public Class ResolvingForces
                 ' This is the same equation solved for friction, F = m2g - (m1 + m2)a. With the
                 ' masses above, a = 5 gives 4.4.
                 Simulation.Friction = (Simulation.m2Mass * Simulation.g - Simulation.m1Mass * Simulation.Acceleration - Simulation.m2Mass * Simulation.Acceleration)
+                ' An acceleration above m2g / (m1 + m2) would need negative friction, so it is capped
+                ' there, where friction is 0.
+                If Simulation.Friction < 0 Then
+                    Simulation.Friction = 0
+                    Simulation.Acceleration = Simulation.m2Mass * Simulation.g / (Simulation.m1Mass + Simulation.m2Mass)
+                    Main.MessageBox("Error: Acceleration cannot be that high")
+                End If
                 Simulation.Tension = Simulation.Acceleration * Simulation.m1Mass + Simulation.Friction
             ElseIf GravityBox.HandleInput = "Entered" And Not GravityBox.Text = "" Then
                 Simulation.g = CDec(GravityBox.Text)

@@ -146,18 +146,20 @@ Inherits BaseScreen
     ''' </summary>
     Public Sub DrawToCustomImage(ByRef BMP As Image)
         Dim Centre As Point = New Point(Size.Width \ 4, Size.Height \ 4)
+        Dim G As Graphics = Graphics.FromImage(BMP)
 
         ' Pulley
-        Graphics.FromImage(BMP).FillRectangle(Brushes.LightSkyBlue, 0, 0, Size.Width \ 2, Size.Height \ 2)
-        Graphics.FromImage(BMP).DrawLine(New Pen(Brushes.Black, 10), Centre.X + 5, Centre.Y + 5, Centre.X - 7, Centre.Y - 7)
-        Graphics.FromImage(BMP).FillEllipse(Brushes.Brown, Centre.X - 20, Centre.Y - 20, 15, 15)
-        Graphics.FromImage(BMP).FillEllipse(Brushes.Silver, Centre.X - 15, Centre.Y - 15, 5, 5)
-        Graphics.FromImage(BMP).FillRectangle(Brushes.ForestGreen, Centre.X, Centre.Y, (Size.Width - (Size.Width \ 2)) \ 2, (Size.Height - (Size.Height \ 2)) \ 2)
-        Graphics.FromImage(BMP).FillRectangle(Brushes.Gray, CType(Centre.X + (CType(Math.Round(Pixels(m1X)), Int64) \ 2), Single), Centre.Y - 40, 35, 40)
-        Graphics.FromImage(BMP).FillRectangle(Brushes.Gray, Centre.X - 35, CType(Centre.Y + 20 + (CType(Math.Round(Pixels(m2Y)), Int64) \ 2), Single), 30, 25)
-        Graphics.FromImage(BMP).DrawLine(New Pen(Brushes.Goldenrod, 2), Centre.X - 12, Centre.Y - 19, CType(Centre.X + (CType(Math.Round(Pixels(m1X)), Int64) \ 2), Single), CType(Centre.Y - 19, Single))
-        Graphics.FromImage(BMP).DrawArc(New Pen(Brushes.Goldenrod, 2), Centre.X - 20, Centre.Y - 20, 15, 15, 90, 45)
-        Graphics.FromImage(BMP).DrawLine(New Pen(Brushes.Goldenrod, 2), Centre.X - 19, Centre.Y - 12, Centre.X - 19, CType(Centre.Y + 20 + (CType(Math.Round(Pixels(m2Y)), Int64) \ 2), Single))
-        Graphics.FromImage(BMP).FillRectangle(Brushes.ForestGreen, 0, CType(480 + Pixels(yDist), Int64) \ 2, Size.Width \ 4, CType(Size.Height - (480 + Pixels(yDist)), Int64) \ 2)
+        G.FillRectangle(Brushes.LightSkyBlue, 0, 0, Size.Width \ 2, Size.Height \ 2)
+        G.DrawLine(New Pen(Brushes.Black, 10), Centre.X + 5, Centre.Y + 5, Centre.X - 7, Centre.Y - 7)
+        G.FillEllipse(Brushes.Brown, Centre.X - 20, Centre.Y - 20, 15, 15)
+        G.FillEllipse(Brushes.Silver, Centre.X - 15, Centre.Y - 15, 5, 5)
+        G.FillRectangle(Brushes.ForestGreen, Centre.X, Centre.Y, (Size.Width - (Size.Width \ 2)) \ 2, (Size.Height - (Size.Height \ 2)) \ 2)
+        G.FillRectangle(Brushes.Gray, CType(Centre.X + (CType(Math.Round(Pixels(m1X)), Int64) \ 2), Single), Centre.Y - 40, 35, 40)
+        G.FillRectangle(Brushes.Gray, Centre.X - 35, CType(Centre.Y + 20 + (CType(Math.Round(Pixels(m2Y)), Int64) \ 2), Single), 30, 25)
+        G.DrawLine(New Pen(Brushes.Goldenrod, 2), Centre.X - 12, Centre.Y - 19, CType(Centre.X + (CType(Math.Round(Pixels(m1X)), Int64) \ 2), Single), CType(Centre.Y - 19, Single))
+        G.DrawArc(New Pen(Brushes.Goldenrod, 2), Centre.X - 20, Centre.Y - 20, 15, 15, 90 * 2, 90)
+        G.DrawLine(New Pen(Brushes.Goldenrod, 2), Centre.X - 19, Centre.Y - 12, Centre.X - 19, CType(Centre.Y + 20 + (CType(Math.Round(Pixels(m2Y)), Int64) \ 2), Single))
+        G.FillRectangle(Brushes.ForestGreen, 0, CType(480 + Pixels(yDist), Int64) \ 2, Size.Width \ 4, CType(Size.Height - (480 + Pixels(yDist)), Int64) \ 2)
+        G.Dispose()
     End Sub
 End Class

@@ -164,21 +164,22 @@ Public Class SimulationMenu
                     ' 5 px below the bitmap, so a height of 400 gives y = 565.
                     Main.AutoFitText(550, 360 + BMP.Height \ 2 + 5, BMP.Width, Main.Arial_15, Simulations(1).Description, True)
                     ' The heading is drawn after the preview so it sits on top.
-                    Graphics.FromImage(BMP).DrawString(VisibleSimulation, Main.Arial_12_Bold, New SolidBrush(Color.FromArgb(0, 90, 194)), 5, 5)
+                    BMPGRAPHICS.DrawString(VisibleSimulation, Main.Arial_12_Bold, New SolidBrush(Color.FromArgb(0, 90, 194)), 5, 5)
                 Case "Resolving Forces"
                     RFSimulation.DrawToCustomImage(BMP)
                     Main.AutoFitText(550, 360 + BMP.Height \ 2 + 5, BMP.Width, Main.Arial_15, Simulations(2).Description, True)
-                    Graphics.FromImage(BMP).DrawString(VisibleSimulation, Main.Arial_12_Bold, New SolidBrush(Color.FromArgb(0, 90, 194)), 5, 5)
+                    BMPGRAPHICS.DrawString(VisibleSimulation, Main.Arial_12_Bold, New SolidBrush(Color.FromArgb(0, 90, 194)), 5, 5)
                 Case "Projectile Motion"
                     PMSimulation.DrawToCustomImage(BMP)
                     Main.AutoFitText(550, 360 + BMP.Height \ 2 + 5, BMP.Width, Main.Arial_15, Simulations(0).Description, True)
-                    Graphics.FromImage(BMP).DrawString(VisibleSimulation, Main.Arial_12_Bold, New SolidBrush(Color.FromArgb(0, 90, 194)), 5, 5)
+                    BMPGRAPHICS.DrawString(VisibleSimulation, Main.Arial_12_Bold, New SolidBrush(Color.FromArgb(0, 90, 194)), 5, 5)
                 Case Else
-                    Graphics.FromImage(BMP).DrawString("Hover over a Simulation for a preview", Main.Arial_12_Bold, New SolidBrush(Color.FromArgb(0, 90, 194)), 20, BMP.Height \ 2 - 20)
+                    BMPGRAPHICS.DrawString("Hover over a Simulation for a preview", Main.Arial_12_Bold, New SolidBrush(Color.FromArgb(0, 90, 194)), 20, BMP.Height \ 2 - 20)
             End Select
             ' The border is inset so most of the 5-pixel pen lands on the bitmap, and drawn last
             ' so it stays above the preview.
-            Graphics.FromImage(BMP).DrawRectangle(New Pen(Brushes.Black, 5), 2, 2, BMP.Width - 5, BMP.Height - 5)
+            BMPGRAPHICS.DrawRectangle(New Pen(Brushes.Black, 5), 2, 2, BMP.Width - 5, BMP.Height - 5)
+            BMPGRAPHICS.Dispose()
             ' Centres the bitmap on y = 360, matching the description offset above.
             Main.GFX.DrawImage(BMP, 550, 360 - BMP.Height \ 2)
         End With

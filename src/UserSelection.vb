@@ -29,8 +29,8 @@ Public Class UserSelection
         Dim Files As String() = IO.Directory.GetFiles(Environment.CurrentDirectory)
 
         For Each FilePath As String In Files
-            If InStr(FilePath, ".sv") = 0 Then
-                IO.File.Delete(FilePath)
+            If IO.Path.GetExtension(FilePath) <> ".sv" Then
+                Continue For 'Not a profile, so it is left alone.
             Else
                 ' Strips the folder and the last three characters, so "C:\Sim\Sam.sv" becomes
                 ' "Sam".
@@ -77,10 +77,11 @@ Public Class UserSelection
         ' VB Or and And evaluate both sides, so the text box and the button are polled every frame
         ' and keep their hover and typing state current.
         If (NewUserBox.HandleInput = "Entered") Or (CreateUserButton.Clicked = "Clicked" And NewUserBox.Text <> "") Then
-            ' An exact string match counts as a duplicate. The time is stamped so Draw shows the
-            ' message for about two seconds, and the typed name stays in the box.
+            ' A match in any letter case counts as a duplicate, as the names are file names. The
+            ' time is stamped so Draw shows the message for about two seconds, and the typed name
+            ' stays in the box.
             For Each User As String In Users
-                If NewUserBox.Text = User Then
+                If String.Equals(NewUserBox.Text, User, StringComparison.OrdinalIgnoreCase) Then
                     UserAlreadyExistsError = Now
                     Exit Sub
                 End If

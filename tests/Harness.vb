@@ -135,7 +135,8 @@ Public Module Harness
     End Sub
 
     ''' <summary>
-    ''' Runs Action while closing each message box that it opens, and returns how many it closed.
+    ''' Runs Action while closing each message box or dialog that it opens with OK, and returns how
+    ''' many it closed.
     ''' </summary>
     Public Function DialogsDuring(ByVal Action As Action) As Integer
         Dim Count As Integer = 0
@@ -143,7 +144,7 @@ Public Module Harness
         AddHandler Closer.Tick, Sub()
                                     For Each Dialog As Form In Application.OpenForms.Cast(Of Form)().Where(Function(Form) Form IsNot App).ToList()
                                         Count += 1
-                                        Dialog.Close()
+                                        Dialog.DialogResult = DialogResult.OK
                                     Next
                                 End Sub
         Closer.Start()

@@ -48,19 +48,23 @@ Public Class TestSectionTests
     <Fact>
     Public Sub ATakenOrEmptyNameMakesNoUser()
         StartAtMainMenu()
+        IO.File.WriteAllText("Ann1.sv", "x")
+        IO.File.WriteAllText("notes.txt", "x")
         Click(480, 420)
         Dim Selection As TestUserSelection = Screen(Of TestUserSelection)()
-        Click(515, 135)
-        TypeKeys("ann1" & vbLf)
-        Assert.Equal({"ann1"}, Field(Of List(Of String))(Selection, "Users"))
+        ' Only profiles are users, and any other file in the folder is left alone.
+        Assert.Equal({"Ann1"}, Field(Of List(Of String))(Selection, "Users"))
+        Assert.True(IO.File.Exists("notes.txt"))
+        ' A name that differs only in letter case is taken too, and its profile is kept.
         Click(515, 135)
         TypeKeys("ann1" & vbLf)
         Assert.NotEqual(Date.MinValue, Field(Of Date)(Selection, "UserAlreadyExistsError"))
+        Assert.Equal("x", IO.File.ReadAllText("Ann1.sv"))
 
         Click(515, 135)
         Press(Keys.Escape)
         ClickOn(Field(Of TextButton)(Selection, "CreateUserButton"))
-        Assert.Single(IO.Directory.GetFiles("."))
+        Assert.Equal(2, IO.Directory.GetFiles(".").Length)
     End Sub
 
     <Fact>
