@@ -87,7 +87,7 @@ Public Class ForcesOnSlopes : Inherits BaseScreen
 
 
         For Each Key As Integer In Main.KeysDown
-            If Key = 32 Then  'Space Bar
+            If Key = Keys.Space Then
                 If Simulation.Enabled Then
                     Simulation.Enabled = False
                 Else

@@ -56,13 +56,13 @@ Public Class NumberBox
                 ' Keypad digits (96-105) shifted down by 48 land on the top-row digit codes
                 ' 48-57, so one case handles both. For example, keypad 7 is 103, which becomes
                 ' 55, and Chr(55) is "7".
-                If KeyCode >= 96 And KeyCode <= 105 Then 'numeric key
+                If KeyCode >= Keys.NumPad0 And KeyCode <= Keys.NumPad9 Then 'numeric key
                     KeyCode -= 48
                 End If
-                ' The main period key is remapped to 110 (Keys.Decimal) so it shares the
-                ' keypad decimal-point case below.
+                ' The main period key is remapped to Keys.Decimal so it shares the keypad
+                ' decimal-point case below.
                 If KeyCode = Keys.OemPeriod Then 'decimal point
-                    KeyCode = 110
+                    KeyCode = Keys.Decimal
                 End If
                 Select Case KeyCode
                     Case Keys.Enter
@@ -78,7 +78,7 @@ Public Class NumberBox
                         Text = ""
                         Focused = False
 
-                    Case 48 To 57 'numbers 0-9
+                    Case Keys.D0 To Keys.D9 'numbers 0-9
                         If Text.Length < MaxChars Then
                             Text = Text & Chr(KeyCode)
                         Else
@@ -197,7 +197,7 @@ Public Class WritingBox
     Public Function HandleInput()
         If Focused = True Then
             For Each KeyCode As Integer In Main.KeysDown
-                If KeyCode >= 96 And KeyCode <= 105 Then 'numeric key
+                If KeyCode >= Keys.NumPad0 And KeyCode <= Keys.NumPad9 Then 'numeric key
                     KeyCode -= 48
                 End If
                 Select Case KeyCode
@@ -211,7 +211,7 @@ Public Class WritingBox
                         Text = ""
                         Focused = False
 
-                    Case 48 To 57 'numbers 0-9
+                    Case Keys.D0 To Keys.D9 'numbers 0-9
                         If Text.Length < MaxChars Then
                             Text = Text & Chr(KeyCode)
                         Else
@@ -220,7 +220,7 @@ Public Class WritingBox
 
                     ' Letter key codes 65-90 equal the ASCII codes for "A"-"Z", so Chr gives
                     ' the letter directly.
-                    Case 65 To 90 'letters A-Z
+                    Case Keys.A To Keys.Z 'letters A-Z
                         If Text.Length < MaxChars Then
                             ' Capitals need Shift alone. Shift with Ctrl or Alt gives
                             ' lowercase, and Caps Lock is not checked.
