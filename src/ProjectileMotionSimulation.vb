@@ -69,13 +69,13 @@ Inherits BaseScreen
                 TTimer = Now
                 Dim TempX As Double
                 Dim TempY As Double
-                For I = 1 To 10000 Step 1
+                For I = 1 To 10000
                     ' Position comes from the closed-form equations at time T, so the step size
                     ' only affects how finely collisions are detected. BallS.Y is height above the
                     ' ground, which Draw converts with GroundY − BallS.Y.
                     TempX = InitialBallS.X + Pixels((FiringV.X * T))
                     TempY = InitialBallS.Y + Pixels((FiringV.Y * T) + (0.5 * g * Math.Pow(T, 2)))
-                    BallV.Y = CType((FiringV.Y + (g * T)), Single)
+                    BallV.Y = FiringV.Y + (g * T)
                     ' Horizontal motion runs only while BallV.X is nonzero. Every stop below
                     ' zeroes it, which freezes X for the rest of the run.
                     If Math.Abs(BallV.X) > 0 Then
@@ -86,14 +86,14 @@ Inherits BaseScreen
                                 BallS.X = 0
                                 BallV.X = 0
                             ElseIf TempX >= Size.Width - BallRadius Then
-                                BallS.X = CType(Size.Width - BallRadius, Single)
+                                BallS.X = Size.Width - BallRadius
                                 BallV.X = 0
                             ElseIf TempX > WallX Then
-                                BallS.X = CType(WallX, Single)
+                                BallS.X = WallX
                                 BallV.X = 0
                             End If
                         Else
-                            BallS.X = CType(TempX, Single)
+                            BallS.X = TempX
                         End If
                     End If
                     If Math.Abs(BallV.Y) > 0 Then
@@ -103,8 +103,8 @@ Inherits BaseScreen
                             ' is above it, and Draw shows the overshoot in metres to two places.
                             If TempY > GroundY - 2 * BallRadius Then
                                 BallOutOfTop = True
-                                AmountOutOfTop = CType(Math.Round(Metres(TempY - (GroundY - 2 * BallRadius)), 2), Decimal)
-                                BallS.Y = CType(GroundY - 2 * BallRadius, Single)
+                                AmountOutOfTop = Math.Round(Metres(TempY - (GroundY - 2 * BallRadius)), 2)
+                                BallS.Y = GroundY - 2 * BallRadius
                                 BallV.Y = 0
                             ElseIf TempY < 0 Then
                                 BallS.Y = 0
@@ -113,7 +113,7 @@ Inherits BaseScreen
                                 Finished = True
                             End If
                         Else
-                            BallS.Y = CType(TempY, Single)
+                            BallS.Y = TempY
                             BallOutOfTop = False
                         End If
                     End If
@@ -163,7 +163,7 @@ Inherits BaseScreen
         G.FillRectangle(Brushes.Gray, (WallX + BallRadius) \ 2, (CType(WallY2, Int32) + BallRadius) \ 2, WallWidth \ 2, (GroundY - CType(WallY2, Int32) - BallRadius) \ 2)
 
         ' Draw Ball
-        G.FillEllipse(Brushes.Black, CType((BallS.X - BallRadius) \ 2, Int64), CType((GroundY - BallS.Y - 2 * BallRadius) \ 2, Int64), BallRadius, BallRadius)
+        G.FillEllipse(Brushes.Black, (BallS.X - BallRadius) \ 2, (GroundY - BallS.Y - 2 * BallRadius) \ 2, BallRadius, BallRadius)
         G.Dispose()
     End Sub
 End Class

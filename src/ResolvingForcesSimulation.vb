@@ -43,7 +43,7 @@ Inherits BaseScreen
         m2Mass = 2
         Friction = 4
         xDist = 5
-        yDist = CType(xDist * 0.8, Single)
+        yDist = xDist * 0.8
         ResetVariables()
     End Sub
 
@@ -68,7 +68,7 @@ Inherits BaseScreen
         Friction = InputFriction
         xDist = InputXDist
         ' m2 drops 0.8 of xDist, so m1 ends at 0.2 × xDist and the string length stays constant.
-        yDist = CType(xDist * 0.8, Single)
+        yDist = xDist * 0.8
 
         ResetVariables()
     End Sub
@@ -88,10 +88,10 @@ Inherits BaseScreen
                 TTimer = Now
                 Dim TempX As Single
                 Dim TempY As Single
-                For I = 1 To 10000 Step 1
-                    TempX = CType(xDist - (0.5 * Acceleration * Math.Pow(T, 2)), Single)
-                    TempY = CType((0.5 * Acceleration * Math.Pow(T, 2)), Single)
-                    Velocity = CType(Acceleration * T, Single)
+                For I = 1 To 10000
+                    TempX = xDist - (0.5 * Acceleration * Math.Pow(T, 2))
+                    TempY = 0.5 * Acceleration * Math.Pow(T, 2)
+                    Velocity = Acceleration * T
                     ' If Acceleration is zero or negative (friction at least m2·g), Velocity never
                     ' goes above zero, nothing moves and Finished is never set. The first step, at
                     ' T = 0, is also skipped.
@@ -103,7 +103,7 @@ Inherits BaseScreen
                             Velocity = 0
                             Acceleration = 0
                             m2Y = yDist
-                            m1X = CType(xDist * 0.2, Single)
+                            m1X = xDist * 0.2
                             Finished = True
                         Else
                             m1X = TempX
@@ -154,12 +154,12 @@ Inherits BaseScreen
         G.FillEllipse(Brushes.Brown, Centre.X - 20, Centre.Y - 20, 15, 15)
         G.FillEllipse(Brushes.Silver, Centre.X - 15, Centre.Y - 15, 5, 5)
         G.FillRectangle(Brushes.ForestGreen, Centre.X, Centre.Y, (Size.Width - (Size.Width \ 2)) \ 2, (Size.Height - (Size.Height \ 2)) \ 2)
-        G.FillRectangle(Brushes.Gray, CType(Centre.X + (CType(Math.Round(Pixels(m1X)), Int64) \ 2), Single), Centre.Y - 40, 35, 40)
-        G.FillRectangle(Brushes.Gray, Centre.X - 35, CType(Centre.Y + 20 + (CType(Math.Round(Pixels(m2Y)), Int64) \ 2), Single), 30, 25)
-        G.DrawLine(New Pen(Brushes.Goldenrod, 2), Centre.X - 12, Centre.Y - 19, CType(Centre.X + (CType(Math.Round(Pixels(m1X)), Int64) \ 2), Single), CType(Centre.Y - 19, Single))
+        G.FillRectangle(Brushes.Gray, Centre.X + Math.Round(Pixels(m1X)) \ 2, Centre.Y - 40, 35, 40)
+        G.FillRectangle(Brushes.Gray, Centre.X - 35, Centre.Y + 20 + Math.Round(Pixels(m2Y)) \ 2, 30, 25)
+        G.DrawLine(New Pen(Brushes.Goldenrod, 2), Centre.X - 12, Centre.Y - 19, Centre.X + Math.Round(Pixels(m1X)) \ 2, Centre.Y - 19)
         G.DrawArc(New Pen(Brushes.Goldenrod, 2), Centre.X - 20, Centre.Y - 20, 15, 15, 90 * 2, 90)
-        G.DrawLine(New Pen(Brushes.Goldenrod, 2), Centre.X - 19, Centre.Y - 12, Centre.X - 19, CType(Centre.Y + 20 + (CType(Math.Round(Pixels(m2Y)), Int64) \ 2), Single))
-        G.FillRectangle(Brushes.ForestGreen, 0, CType(480 + Pixels(yDist), Int64) \ 2, Size.Width \ 4, CType(Size.Height - (480 + Pixels(yDist)), Int64) \ 2)
+        G.DrawLine(New Pen(Brushes.Goldenrod, 2), Centre.X - 19, Centre.Y - 12, Centre.X - 19, Centre.Y + 20 + Math.Round(Pixels(m2Y)) \ 2)
+        G.FillRectangle(Brushes.ForestGreen, 0, (480 + Pixels(yDist)) \ 2, Size.Width \ 4, (Size.Height - (480 + Pixels(yDist))) \ 2)
         G.Dispose()
     End Sub
 End Class
