@@ -142,21 +142,21 @@ Inherits BaseScreen
 
     Public Overrides Sub Draw()
         ' Centres the title on x = 261 by subtracting half its measured width.
-        Main.GFX.DrawString("Forces On Slopes", Main.Arial_30_Bold, New SolidBrush(System.Drawing.Color.FromArgb(199, 0, 0)), New Point(261 - (CType(Main.GFX.MeasureString("Forces On Slopes", Main.Arial_30_Bold).Width, Int64) \ 2), 25))
-        Main.GFX.DrawString("TEST", Main.Arial_50_Bold, New SolidBrush(System.Drawing.Color.FromArgb(199, 0, 0)), New Point(522, 10))
+        Main.GFX.DrawString("Forces On Slopes", Main.Arial_30_Bold, New SolidBrush(Color.FromArgb(199, 0, 0)), New Point(261 - Main.GFX.MeasureString("Forces On Slopes", Main.Arial_30_Bold).Width \ 2, 25))
+        Main.GFX.DrawString("TEST", Main.Arial_50_Bold, New SolidBrush(Color.FromArgb(199, 0, 0)), New Point(522, 10))
         If twoDPWarning = True Then
             ' Shows the warning for 800 ms of every second, which makes it flash.
             If Now.Millisecond < 800 Then
-                Main.GFX.DrawString("All numerical answers must be given to at least two decimal places.", Main.Arial_10, Brushes.Blue, CSng(274 + (2 / 7)), CSng(82 + (6 / 7)))
+                Main.GFX.DrawString("All numerical answers must be given to at least two decimal places.", Main.Arial_10, Brushes.Blue, 274 + (2 / 7), 82 + (6 / 7))
             End If
         Else
-            Main.GFX.DrawString("All numerical answers must be given to at least two decimal places.", Main.Arial_10, New SolidBrush(System.Drawing.Color.FromArgb(199, 0, 0)), CSng(274 + (2 / 7)), CSng(82 + (6 / 7)))
+            Main.GFX.DrawString("All numerical answers must be given to at least two decimal places.", Main.Arial_10, New SolidBrush(Color.FromArgb(199, 0, 0)), 274 + (2 / 7), 82 + (6 / 7))
         End If
         MenuButton.Draw()
         SettingsButton.Draw()
 
-        Main.GFX.DrawLine(New Pen(New SolidBrush(System.Drawing.Color.FromArgb(199, 0, 0)), 5), New Point(274, 103), New Point(960, 103))
-        Main.GFX.DrawLine(New Pen(New SolidBrush(System.Drawing.Color.FromArgb(199, 0, 0)), 5), New Point(274, 101), New Point(274, 720))
+        Main.GFX.DrawLine(New Pen(New SolidBrush(Color.FromArgb(199, 0, 0)), 5), New Point(274, 103), New Point(960, 103))
+        Main.GFX.DrawLine(New Pen(New SolidBrush(Color.FromArgb(199, 0, 0)), 5), New Point(274, 101), New Point(274, 720))
 
         ' Simulation.Visible is only cleared where Report is created, so Report exists whenever
         ' this branch draws it.

@@ -68,33 +68,33 @@ Partial Public Class MyProgressReport : Inherits BaseScreen
     ''' </summary>
     Private Function DrawRow(ByVal String1 As String, ByVal String2 As String, ByVal TempY As Integer)
         Dim Width1, Width2 As Integer
-        Width1 = CInt(Main.GFX.MeasureString(String1, Main.Arial_20).Width)
-        Width2 = CInt(Main.GFX.MeasureString(String2, Main.Arial_20).Width)
+        Width1 = Main.GFX.MeasureString(String1, Main.Arial_20).Width
+        Width2 = Main.GFX.MeasureString(String2, Main.Arial_20).Width
         ' Centres the pair as one string about x = 480, e.g. widths 200 and 60 start at 350,
         ' second part at 550.
-        Main.GFX.DrawString(String1, Main.Arial_20, Brushes.Black, CSng(480 - (Width1 + Width2) \ 2), TempY)
-        Main.GFX.DrawString(String2, Main.Arial_20, New SolidBrush(Color.FromArgb(0, 128, 0)), CSng(480 - (Width1 + Width2) \ 2 + Width1), TempY)
+        Main.GFX.DrawString(String1, Main.Arial_20, Brushes.Black, 480 - (Width1 + Width2) \ 2, TempY)
+        Main.GFX.DrawString(String2, Main.Arial_20, New SolidBrush(Color.FromArgb(0, 128, 0)), 480 - (Width1 + Width2) \ 2 + Width1, TempY)
         Return Main.GFX.MeasureString(String1 & String2, Main.Arial_20).Height
     End Function
 
     Public Overrides Sub Draw()
         Dim TempY As Integer = 15
 
-        Main.GFX.DrawString("MY PROGRESS", Main.Arial_30_Bold, New SolidBrush(Color.FromArgb(0, 128, 0)), CSng(480 - CLng(Main.GFX.MeasureString("MY PROGRESS", Main.Arial_30_Bold).Width) \ 2), TempY)
-        TempY = CInt(TempY + Main.GFX.MeasureString("MY PROGRESS", Main.Arial_30_Bold).Height)
+        Main.GFX.DrawString("MY PROGRESS", Main.Arial_30_Bold, New SolidBrush(Color.FromArgb(0, 128, 0)), 480 - Main.GFX.MeasureString("MY PROGRESS", Main.Arial_30_Bold).Width \ 2, TempY)
+        TempY = TempY + Main.GFX.MeasureString("MY PROGRESS", Main.Arial_30_Bold).Height
 
-        Main.GFX.DrawString(Main.CurrentUser, Main.Arial_30_Bold, Brushes.Black, CSng(480 - CLng(Main.GFX.MeasureString(Main.CurrentUser, Main.Arial_30_Bold).Width) \ 2), TempY)
-        TempY = CInt(TempY + (Main.GFX.MeasureString(Main.CurrentUser, Main.Arial_30_Bold).Height + 15))
+        Main.GFX.DrawString(Main.CurrentUser, Main.Arial_30_Bold, Brushes.Black, 480 - Main.GFX.MeasureString(Main.CurrentUser, Main.Arial_30_Bold).Width \ 2, TempY)
+        TempY = TempY + (Main.GFX.MeasureString(Main.CurrentUser, Main.Arial_30_Bold).Height + 15)
 
         MainMenuButton.Draw()
         SettingsButton.Draw()
 
         ' With no reports nothing below reads the stats, graph buttons or GraphPoints.
         If TestReports.Count > 0 Then
-            TempY += DrawRow("Tests Completed: ", CStr(TestReports.Count), TempY)
-            TempY += DrawRow("Average Score: ", CStr(AverageScore) & "%", TempY)
-            TempY += DrawRow("Date Started: ", CStr(FirstTestDate.Date), TempY)
-            TempY += DrawRow("Most Recent Test: ", CStr(RecentTestDate.Date), TempY)
+            TempY += DrawRow("Tests Completed: ", TestReports.Count, TempY)
+            TempY += DrawRow("Average Score: ", AverageScore & "%", TempY)
+            TempY += DrawRow("Date Started: ", FirstTestDate.Date, TempY)
+            TempY += DrawRow("Most Recent Test: ", RecentTestDate.Date, TempY)
             TempY += DrawRow("Best Category: ", BestCategoryName, TempY)
             TempY += DrawRow("Worst Category: ", WorstCategoryName, TempY)
 
@@ -136,7 +136,7 @@ Partial Public Class MyProgressReport : Inherits BaseScreen
             Next
 
         Else
-            Main.GFX.DrawString("You have not yet completed any tests.", Main.Arial_30_Bold, New SolidBrush(Color.FromArgb(0, 128, 0)), CSng(480 - CLng(Main.GFX.MeasureString("You have not yet completed any tests.", Main.Arial_30_Bold).Width) \ 2), 360)
+            Main.GFX.DrawString("You have not yet completed any tests.", Main.Arial_30_Bold, New SolidBrush(Color.FromArgb(0, 128, 0)), 480 - Main.GFX.MeasureString("You have not yet completed any tests.", Main.Arial_30_Bold).Width \ 2, 360)
         End If
     End Sub
 

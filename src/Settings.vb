@@ -56,16 +56,16 @@ Public Class Settings : Inherits BaseScreen
         ' does not move its button.
         Dim TempY As Integer = 150
 
-        Main.GFX.DrawString("Settings", Main.Arial_50_Bold, New SolidBrush(Color.FromArgb(166, 0, 232)), CSng(480 - CLng(Main.GFX.MeasureString("Settings", Main.Arial_50_Bold).Width) \ 2), 20) 'draw title
+        Main.GFX.DrawString("Settings", Main.Arial_50_Bold, New SolidBrush(Color.FromArgb(166, 0, 232)), 480 - Main.GFX.MeasureString("Settings", Main.Arial_50_Bold).Width \ 2, 20) 'draw title
         BackButton.Draw() 'draw buttons
 
         'draw settings options
-        Main.GFX.DrawString("Program Border Colour: ", Main.Arial_20, New SolidBrush(Color.FromArgb(166, 0, 232)), 20, CSng(TempY))
-        TempY = CInt(TempY + (Main.GFX.MeasureString("Program Border Colour: ", Main.Arial_20).Height + 10))
+        Main.GFX.DrawString("Program Border Colour: ", Main.Arial_20, New SolidBrush(Color.FromArgb(166, 0, 232)), 20, TempY)
+        TempY = TempY + (Main.GFX.MeasureString("Program Border Colour: ", Main.Arial_20).Height + 10)
         BorderColourSelector.Draw()
 
-        Main.GFX.DrawString("Enable Debug Toggling: ", Main.Arial_20, New SolidBrush(Color.FromArgb(166, 0, 232)), 20, CSng(TempY))
-        TempY = CInt(TempY + (Main.GFX.MeasureString("Enable Debug Toggling: ", Main.Arial_20).Height + 10))
+        Main.GFX.DrawString("Enable Debug Toggling: ", Main.Arial_20, New SolidBrush(Color.FromArgb(166, 0, 232)), 20, TempY)
+        TempY = TempY + (Main.GFX.MeasureString("Enable Debug Toggling: ", Main.Arial_20).Height + 10)
         EnableDebugToggling.Draw()
     End Sub
 End Class
