@@ -17,8 +17,7 @@ Public Class AlignCentreMenu
             For Each Click As Main.MouseButtonInfo In Main.MouseButtonsUp
                 If Click.Button = MouseButtons.Left Then
                     For Each MenuOption As String In MenuOptions
-                        Dim OptionWidth As Integer = CInt((Main.GFX.MeasureString(MenuOption, MenuFont).Width))
-                        Dim OptionHeight As Integer = CInt((Main.GFX.MeasureString(MenuOption, MenuFont).Height))
+                        Dim OptionWidth As Integer = CInt(Main.GFX.MeasureString(MenuOption, MenuFont).Width)
                         ' Option N spans from MenuLocation.Y + N×MenuOptionY to the next row, and
                         ' half its measured width either side of the centre. For example, width
                         ' 100 at X=300 covers 250 to 350. Bounds are strict, so a point exactly on
@@ -38,8 +37,7 @@ Public Class AlignCentreMenu
     Sub Draw()
         Dim OptionCounter As Integer = 0
         For Each MenuOption As String In MenuOptions
-            Dim OptionWidth As Integer = CInt((Main.GFX.MeasureString(MenuOption, MenuFont).Width))
-            Dim OptionHeight As Integer = CInt((Main.GFX.MeasureString(MenuOption, MenuFont).Height))
+            Dim OptionWidth As Integer = CInt(Main.GFX.MeasureString(MenuOption, MenuFont).Width)
             ' This test matches the one in Update, so the highlighted option is the one a click
             ' selects. Change both together.
             If Control.MousePosition.X - Main.Left - 15 > MenuLocation.X - (OptionWidth \ 2) And Control.MousePosition.X - Main.Left - 15 < MenuLocation.X + (OptionWidth \ 2) And Control.MousePosition.Y - Main.Top - 15 > MenuLocation.Y + (MenuOptionY * OptionCounter) And Control.MousePosition.Y - Main.Top - 15 < MenuLocation.Y + (MenuOptionY * (OptionCounter + 1)) Then

@@ -17,8 +17,7 @@ Public Class AlignLeftMenu
             For Each Click As Main.MouseButtonInfo In Main.MouseButtonsUp
                 If Click.Button = MouseButtons.Left Then
                     For Each MenuOption As String In MenuOptions
-                        Dim OptionWidth As Integer = CInt((Main.GFX.MeasureString(MenuOption, MenuFont).Width))
-                        Dim OptionHeight As Integer = CInt((Main.GFX.MeasureString(MenuOption, MenuFont).Height))
+                        Dim OptionWidth As Integer = CInt(Main.GFX.MeasureString(MenuOption, MenuFont).Width)
                         ' Option N spans from the left edge across its measured width, and from
                         ' MenuLocation.Y + N×MenuOptionY to the next row. With MenuOptionY 22 the
                         ' second option covers Y+22 to Y+44, with the edges excluded.
@@ -37,8 +36,7 @@ Public Class AlignLeftMenu
     Sub Draw()
         Dim OptionCounter As Integer = 0
         For Each MenuOption As String In MenuOptions
-            Dim OptionWidth As Integer = CInt((Main.GFX.MeasureString(MenuOption, MenuFont).Width))
-            Dim OptionHeight As Integer = CInt((Main.GFX.MeasureString(MenuOption, MenuFont).Height))
+            Dim OptionWidth As Integer = CInt(Main.GFX.MeasureString(MenuOption, MenuFont).Width)
             ' Keep this test identical to the one in Update so the highlight shows the option a
             ' click will select.
             If Control.MousePosition.X - Main.Left - 15 > MenuLocation.X And Control.MousePosition.X - Main.Left - 15 < MenuLocation.X + OptionWidth And Control.MousePosition.Y - Main.Top - 15 > MenuLocation.Y + (MenuOptionY * OptionCounter) And Control.MousePosition.Y - Main.Top - 15 < MenuLocation.Y + (MenuOptionY * (OptionCounter + 1)) Then
