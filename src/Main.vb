@@ -55,7 +55,6 @@ Public Class Main
 
     'Takes input string, splits it to fit within a given width using white
     'spaces only, and returns the Y value of the next line.
-    'Version 1 40 lines NOT TESTED 1%
     Public Function AutoFitText(ByVal X As Integer, ByVal Y As Integer, ByVal MaxWidth As Integer, ByVal Font As Font, ByVal Text As String, Optional Display As Boolean = True)
         Dim WordsList, LinesList As New List(Of String)
         Dim CurrentLine As String = ""
@@ -101,7 +100,6 @@ Public Class Main
     'passes each time to modify it.
     'I cannot be bothered to add random character string generation to increase the size with a
     'number tacked onto the beginning to do substrings, so just do a moderate level of encryption.
-    'Version 9 40 lines TESTED 99%
     Public Function EncryptString(ByVal PlainText As String) As String
         Try
             Dim A, B, C, D As String
@@ -145,7 +143,6 @@ Public Class Main
     End Function
 
     'Decrypts string that was encrypted with the above encryption function.
-    'Version 9 60 lines TESTED 90%
     Public Function DecryptString(ByVal CipherText As String) As String
         Try
             If CipherText = "" Then
