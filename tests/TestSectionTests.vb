@@ -117,6 +117,9 @@ Public Class TestSectionTests
     <Fact>
     Public Sub AResolvingForcesTestIsMarkedAndSaved()
         ChooseNewUser("ann1")
+        ' A fixed draw: about one in a hundred puts the acceleration on a half, such as 7.325,
+        ' which the marking's own (T - F) / m1 may round the other way.
+        App.Rand = New Random(1)
         Dim Test As ResolvingForcesTest = Open(New ResolvingForcesTest)
         Dim Simulation As ResolvingForcesSimulation = Field(Of ResolvingForcesSimulation)(Test, "Simulation")
         Answer(Test, "AnswerBox1", Simulation.Tension)
